@@ -73,6 +73,8 @@ Public Class Form1Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' Mono's SerialPort joins no container, so disposing the form leaves the port open.
+        Find("disconnect_button").PerformClick()
         closer.Dispose()
         form.Dispose()
         ' The board opens its line again once the form has closed it.
