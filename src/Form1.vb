@@ -16,6 +16,11 @@ Public Class Form1
     Private Sub connect_button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles connect_button.Click
         Try
             SerialPort1.PortName = COMportNameBox.Text
+            If timeout_box.Checked Then
+                SerialPort1.WriteTimeout = 500
+            Else
+                SerialPort1.WriteTimeout = IO.Ports.SerialPort.InfiniteTimeout
+            End If
             SerialPort1.Open() 'Open COM port
             disconnect_button.Enabled = True
             connect_button.Enabled = False

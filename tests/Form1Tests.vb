@@ -143,6 +143,18 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub EnableTimeoutSetsTheWriteTimeoutOfThePort()
+        Dim port = form.GetType().GetProperty("SerialPort1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)
+        Connect()
+        Assert.Equal(500, port.WriteTimeout)
+        Find("disconnect_button").PerformClick()
+        BoardFixture.Pump(300)
+        Find("timeout_box").Checked = False
+        Connect()
+        Assert.Equal(IO.Ports.SerialPort.InfiniteTimeout, port.WriteTimeout)
+    End Sub
+
+    <Fact>
     Public Sub DriveSendsOneHorizontalMoveAtATime()
         Connect()
         Dim e As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
