@@ -96,19 +96,19 @@ Public Class Form1Tests
         target.GetType().GetMethod("On" & name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {e})
     End Sub
 
-    ''' <summary>Holds a key down, then lets it go, and returns what the board received each time.</summary>
     Function Key(ByVal code As Keys) As String
-        Raise(form, "KeyDown", New KeyEventArgs(code))
-        Dim pressed = board.Take("dd 00")
-        Raise(form, "KeyUp", New KeyEventArgs(code))
-        Return pressed & " / " & board.Take("dd 00")
+        Return Hold(form, "Key", New KeyEventArgs(code))
     End Function
 
     Function Mouse(ByVal button As String) As String
-        Dim e As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
-        Raise(Find(button), "MouseDown", e)
+        Return Hold(Find(button), "Mouse", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+    End Function
+
+    ''' <summary>Holds a key or mouse button down, then lets it go, and returns what the board received each time.</summary>
+    Function Hold(ByVal target As Control, ByVal kind As String, ByVal e As EventArgs) As String
+        Raise(target, kind & "Down", e)
         Dim pressed = board.Take("dd 00")
-        Raise(Find(button), "MouseUp", e)
+        Raise(target, kind & "Up", e)
         Return pressed & " / " & board.Take("dd 00")
     End Function
 
@@ -194,8 +194,10 @@ Public Class Form1Tests
         Find("LED_checkbox").Checked = True
         Assert.Equal("dd 40", board.Take("dd 40"))
         Assert.Equal("dd 68 / dd 40", Key(Keys.W))
+        Raise(form, "KeyDown", New KeyEventArgs(Keys.Q))
+        Assert.Equal("dd 41", board.Take("dd 41"))
         Find("LED_checkbox").Checked = False
-        Assert.Equal("dd 00", board.Take("dd 00"))
+        Assert.Equal("dd 01", board.Take("dd 01"))
     End Sub
 
     <Fact>
