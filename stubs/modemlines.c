@@ -1,5 +1,5 @@
 /* Stand-in for the serial cable's modem lines (DTR, RTS ...). A pseudo-terminal has none, so the
-   ioctls that Mono's SerialPort.Open uses to set them fail with ENOTTY and Open throws. Preloaded
+   ioctls that Mono's SerialPort uses to set them fail with ENOTTY and it throws IOException. Preloaded
    into the program (LD_PRELOAD), this passes every ioctl to the real one and, only where that fails
    with ENOTTY, keeps the lines of TIOCMGET/TIOCMSET/TIOCMBIS/TIOCMBIC in one variable.
    Built by the start and the tests: gcc -shared -fPIC -o stubs/modemlines.so stubs/modemlines.c -ldl */
