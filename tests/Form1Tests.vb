@@ -74,11 +74,9 @@ Public Class Form1Tests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ' Mono's SerialPort joins no container, so disposing the form leaves the port open.
-        Find("disconnect_button").PerformClick()
+        Disconnect()
         closer.Dispose()
         form.Dispose()
-        ' The board opens its line again once the form has closed it.
-        BoardFixture.Pump(300)
     End Sub
 
     Function Find(ByVal name As String) As Object
@@ -89,6 +87,12 @@ Public Class Form1Tests
         Find("COMportNameBox").Text = board.Port
         Find("connect_button").PerformClick()
         Assert.Equal("00 ff 08", board.Take("00 ff 08"))
+    End Sub
+
+    Sub Disconnect()
+        Find("disconnect_button").PerformClick()
+        ' The board opens its line again once the form has closed it.
+        BoardFixture.Pump(300)
     End Sub
 
     ''' <summary>Raises a protected On... event of a control, as Windows Forms does for mouse and keys.</summary>
@@ -132,12 +136,11 @@ Public Class Form1Tests
     <Fact>
     Public Sub DisconnectLocksTheControlsAndConnectResetsAgain()
         Connect()
-        Find("disconnect_button").PerformClick()
+        Disconnect()
         Assert.Equal("", board.Take(""))
         Assert.All(controls, Sub(c) Assert.False(Find(c).Enabled))
         Assert.True(Find("COMportNameBox").Enabled)
         Assert.True(Find("timeout_box").Enabled)
-        BoardFixture.Pump(300)
         Connect()
         Assert.Empty(messages)
     End Sub
@@ -147,8 +150,7 @@ Public Class Form1Tests
         Dim port = form.GetType().GetProperty("SerialPort1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)
         Connect()
         Assert.Equal(500, port.WriteTimeout)
-        Find("disconnect_button").PerformClick()
-        BoardFixture.Pump(300)
+        Disconnect()
         Find("timeout_box").Checked = False
         Connect()
         Assert.Equal(IO.Ports.SerialPort.InfiniteTimeout, port.WriteTimeout)
