@@ -50,6 +50,8 @@ Public Class Form1
             MessageBox.Show("This program is forbidden access to the COM port. It may be in use by another application, or blocked for security reasons.")
         Catch ex As System.IO.IOException
             MessageBox.Show("Selected COM port wasn't found on this machine, or baudrate is out of range.")
+        Catch ex As ArgumentException
+            MessageBox.Show("Selected COM port wasn't found on this machine, or baudrate is out of range.")
         Catch ex As InvalidOperationException
             MessageBox.Show("Selected COM port is already open.")
         End Try

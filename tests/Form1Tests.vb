@@ -121,8 +121,10 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub ConnectResetsTheBoardAndUnlocksTheControls()
-        Find("COMportNameBox").Text = "/dev/no-such-port"
-        Find("connect_button").PerformClick()
+        For Each name In {"/dev/no-such-port", ""}
+            Find("COMportNameBox").Text = name
+            Find("connect_button").PerformClick()
+        Next
         BoardFixture.Pump(300)
         Assert.All(controls, Sub(c) Assert.False(Find(c).Enabled))
 
@@ -130,7 +132,7 @@ Public Class Form1Tests
         Assert.All(controls, Sub(c) Assert.True(Find(c).Enabled))
         Assert.False(Find("COMportNameBox").Enabled)
         Assert.False(Find("timeout_box").Enabled)
-        Assert.Equal({"Selected COM port wasn't found on this machine, or baudrate is out of range."}, messages)
+        Assert.Equal(Enumerable.Repeat("Selected COM port wasn't found on this machine, or baudrate is out of range.", 2), messages)
     End Sub
 
     <Fact>
