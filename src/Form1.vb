@@ -319,8 +319,8 @@ Public Class Form1
                     uart_out(0) = &HDD
                     uart_out(1) = mega8_outputs
                     SerialPort1.Write(uart_out, 0, 2)
-                    ' Recorded only after Write returns. A TimeoutException skips this line, so
-                    ' the next tick sends the same pin state again.
+                    ' Recorded only after Write returns. A failed Write skips this line and
+                    ' disconnects, and the next Connect resets the vehicle.
                     old_mega8_outputs = mega8_outputs
                 End If
                 If pwm_ready Then
@@ -330,9 +330,18 @@ Public Class Form1
                     SerialPort1.Write(uart_out, 0, 2)
                 End If
             Catch ex As TimeoutException
+                ' disconnect stops the timer, so no tick opens another box behind this one.
+                disconnect()
                 MessageBox.Show("The connection timed out. Check hardware connection to device or select a different port.")
+            Catch ex As System.IO.IOException
+                disconnect()
+                MessageBox.Show("Serial Port is disconnected.")
+            Catch ex As InvalidOperationException
+                disconnect()
+                MessageBox.Show("Serial Port is disconnected.")
             End Try
         Else
+            disconnect()
             MessageBox.Show("Serial Port is disconnected.")
         End If
 

@@ -47,6 +47,11 @@ Public Class BoardFixture
         Loop
     End Sub
 
+    ''' <summary>Ends the line as a pulled cable would; the board opens a new one at the same path.</summary>
+    Public Sub Unplug()
+        Process.Start("pkill", "-g " & board.Id & " -x socat").WaitForExit()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Process.Start("kill", "-- -" & board.Id).WaitForExit()
     End Sub
@@ -67,6 +72,8 @@ Public Class Form1Tests
                                         messages.Add(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
                                         box.Close()
                                     Next
+                                    ' A box a tick would never end: fail at the tenth.
+                                    Assert.True(messages.Count < 10, String.Join(" / ", messages.Distinct()))
                                 End Sub
         closer.Start()
         form.Show()
@@ -145,6 +152,14 @@ Public Class Form1Tests
         Assert.True(Find("timeout_box").Enabled)
         Connect()
         Assert.Empty(messages)
+
+        ' A lost line disconnects with one message, not one a tick.
+        board.Unplug()
+        Raise(form, "KeyDown", New KeyEventArgs(Keys.W))
+        BoardFixture.Pump(1000)
+        Assert.Single(messages)
+        Assert.All(controls, Sub(c) Assert.False(Find(c).Enabled))
+        Connect()
     End Sub
 
     <Fact>
