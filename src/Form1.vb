@@ -270,6 +270,8 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+        ' A release re-enables direction buttons, which stay locked while disconnected.
+        If Not SerialPort1.IsOpen Then Exit Sub
         Select Case e.KeyCode
             Case Keys.A
                 goLeft(invertSteering, True)
