@@ -48,9 +48,7 @@ Public Class Form1
             timeout_box.Enabled = False
         Catch ex As UnauthorizedAccessException
             MessageBox.Show("This program is forbidden access to the COM port. It may be in use by another application, or blocked for security reasons.")
-        Catch ex As System.IO.IOException
-            MessageBox.Show("Selected COM port wasn't found on this machine, or baudrate is out of range.")
-        Catch ex As ArgumentException
+        Catch ex As Exception When TypeOf ex Is System.IO.IOException OrElse TypeOf ex Is ArgumentException
             MessageBox.Show("Selected COM port wasn't found on this machine, or baudrate is out of range.")
         Catch ex As InvalidOperationException
             MessageBox.Show("Selected COM port is already open.")
@@ -335,10 +333,7 @@ Public Class Form1
                 ' disconnect stops the timer, so no tick opens another box behind this one.
                 disconnect()
                 MessageBox.Show("The connection timed out. Check hardware connection to device or select a different port.")
-            Catch ex As System.IO.IOException
-                disconnect()
-                MessageBox.Show("Serial Port is disconnected.")
-            Catch ex As InvalidOperationException
+            Catch ex As Exception When TypeOf ex Is System.IO.IOException OrElse TypeOf ex Is InvalidOperationException
                 disconnect()
                 MessageBox.Show("Serial Port is disconnected.")
             End Try
