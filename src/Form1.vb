@@ -301,8 +301,8 @@ Public Class Form1
     ''' The argument is a keep-mask, not the bit to clear. &amp;H43 clears the whole horizontal
     ''' group (bits 2 to 5), &amp;H7E clears only bit 0 and &amp;H7D only bit 1.
     ''' </summary>
-    Private Sub ReleaseKey(ByVal data As Byte)
-        mega8_outputs = data And mega8_outputs 'Mask out given PIN-bit by "ANDing" it with the current state 
+    Private Sub ReleaseKey(ByVal mask As Byte)
+        mega8_outputs = mask And mega8_outputs 'Mask out given PIN-bit by "ANDing" it with the current state 
         'and then flushing masked data with zeros.
     End Sub
 
